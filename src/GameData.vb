@@ -867,13 +867,13 @@ Public Class GameData
                 If reader.Name = "NameId" Then
                     ' Deserialize consumes the whole NameId element, and MoveToContent then skips
                     ' whitespace to the next sibling.
-                    Dim q As NameId = Serializer.Deserialize(reader)
+                    Dim nid As NameId = Serializer.Deserialize(reader)
 
                     ' Unlike Add, Dictionary.Add throws ArgumentException for an id that is
                     ' already present. A file with a repeated id, or a read into a list that
                     ' already holds one of its ids, fails the load instead of keeping the first
                     ' entry.
-                    Dictionary.Add(q.Id, q)
+                    Dictionary.Add(nid.Id, nid)
                     reader.MoveToContent()
                 Else
                     Exit Do
