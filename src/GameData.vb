@@ -800,12 +800,11 @@ Public Class GameData
         ''' only single ids are keys.
         ''' </summary>
         Public Function GetName(ByVal Id As Integer) As String
-            Dim tstr As String = String.Empty
             Dim nid As NameId = Me.Item(Id)
             If Not nid Is Nothing Then
-                tstr = nid.name
+                Return nid.name
             End If
-            Return tstr
+            Return String.Empty
         End Function
 
         ''' <summary>
