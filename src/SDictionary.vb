@@ -6,6 +6,8 @@
 Public Class SDictionary(Of TKey, TValue)
     Inherits Dictionary(Of TKey, TValue)
     Implements System.Xml.Serialization.IXmlSerializable
+    Private Shared ReadOnly keyer As New System.Xml.Serialization.XmlSerializer(GetType(TKey))
+    Private Shared ReadOnly valuer As New System.Xml.Serialization.XmlSerializer(GetType(TValue))
 
     Public Function GetSchema() As System.Xml.Schema.XmlSchema Implements System.Xml.Serialization.IXmlSerializable.GetSchema
         Return Nothing
@@ -20,8 +22,6 @@ Public Class SDictionary(Of TKey, TValue)
             reader.Read()
             Exit Sub
         End If
-        Dim keyer As New System.Xml.Serialization.XmlSerializer(GetType(TKey))
-        Dim valuer As New System.Xml.Serialization.XmlSerializer(GetType(TValue))
         reader.Read()
         reader.MoveToContent()
         Do While reader.Name = "item"
@@ -36,8 +36,6 @@ Public Class SDictionary(Of TKey, TValue)
     End Sub
 
     Public Sub WriteXml(ByVal writer As System.Xml.XmlWriter) Implements System.Xml.Serialization.IXmlSerializable.WriteXml
-        Dim keyer As New System.Xml.Serialization.XmlSerializer(GetType(TKey))
-        Dim valuer As New System.Xml.Serialization.XmlSerializer(GetType(TValue))
         For Each pair As KeyValuePair(Of TKey, TValue) In Me
             writer.WriteStartElement("item")
             keyer.Serialize(writer, pair.Key)
